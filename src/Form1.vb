@@ -141,7 +141,7 @@ Public Class Form1
         ' lblholdY is the Y position for the next row added by btnAddNew.
         lblholdY.Text = CStr(ctrlLoc)
 
-        Dim lblSearch As Integer = InStr(ipRow, aaa) + Len(aaa)
+        Dim lblSearch As Integer = InStrRev(ipRow, aaa) + Len(aaa)
         lblHoldKeyRight.Text = Strings.Right(ipRow, Len(ipRow) - lblSearch)
 
         ' Enable the Save button
