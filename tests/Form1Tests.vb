@@ -9,7 +9,7 @@ Public Class Form1Tests
     Const CustomRule As String = "RemoteDesktop-CustomPort-3390-In-TCP"
     Const RuleHead As String = "v2.30|Action=Allow|Active=TRUE|Dir=In|Protocol=6|LPort=3389|"
     Const RuleTail As String = "App=%SystemRoot%\system32\svchost.exe|Svc=termservice|Name=Remote Desktop - User Mode (TCP-In)|"
-    Private ReadOnly Today As String = Now.ToString("yyyy/MM/dd")
+    Private ReadOnly TodayText As String = Now.ToString("yyyy/MM/dd")
     Private form As Form1
 
     Shared Sub New()
@@ -20,8 +20,8 @@ Public Class Form1Tests
     ' Each test starts as a first run, on the rules of the firewall stand-in in stubs/.
     Public Sub New()
         Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\SekurAliro", False)
-        Dim stub = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..\..\..\..\stubs\registry\LocalMachine\system\controlset001\services\sharedaccess\parameters\firewallpolicy\firewallrules\values.xml")
-        For Each rule In XElement.Load(stub.Replace("\", IO.Path.DirectorySeparatorChar)).Elements("value")
+        Dim stub = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/registry/LocalMachine/system/controlset001/services/sharedaccess/parameters/firewallpolicy/firewallrules/values.xml")
+        For Each rule In XElement.Load(stub).Elements("value")
             Registry.SetValue(RulesKey, rule.@name, rule.Value)
         Next
     End Sub
@@ -100,7 +100,7 @@ Public Class Form1Tests
         Assert.False(Find("tbIP1").Enabled)
         Assert.True(Find("btnSave").Enabled)
         Assert.True(Find("tbAddIP").Visible And Find("btnAddNew").Visible)
-        Assert.Equal(Today, Find("tbDate").Text)
+        Assert.Equal(TodayText, Find("tbDate").Text)
     End Sub
 
     <Fact>
@@ -134,7 +134,7 @@ Public Class Form1Tests
         Find("tbAddIP").Text = "192.0.2.99"
         Find("tbAddComment").Text = "laptop"
         Assert.Equal("", Click("btnAddNew"))
-        Assert.Equal({"4:", "192.0.2.99", "laptop", Today}, Row(3))
+        Assert.Equal({"4:", "192.0.2.99", "laptop", TodayText}, Row(3))
         Assert.Equal("", Find("tbAddIP").Text & Find("tbAddComment").Text)
     End Sub
 
@@ -154,7 +154,7 @@ Public Class Form1Tests
 
         Assert.Equal("Saved!", Click("btnSave"))
         Assert.Equal(RuleHead & "RA4=198.51.100.0/24|RA4=192.0.2.1|RA4=192.0.2.99|" & RuleTail, Registry.GetValue(RulesKey, DefaultRule, Nothing))
-        Assert.Equal({"office", "", "home", "", "", Today, "0"}, {"ScopeComment0", "ScopeDate0", "ScopeComment1", "ScopeDate1", "ScopeComment2", "ScopeDate2", "RegLocation"}.Select(Function(n) Setting(n)))
+        Assert.Equal({"office", "", "home", "", "", TodayText, "0"}, {"ScopeComment0", "ScopeDate0", "ScopeComment1", "ScopeDate1", "ScopeComment2", "ScopeDate2", "RegLocation"}.Select(Function(n) Setting(n)))
         Assert.Null(Find("tbIP0"))
         Assert.False(Find("btnSave").Enabled)
     End Sub
