@@ -16,6 +16,10 @@ Public Class Form1
         ' See what registry location is required
         If rbRegLocDefault.Checked = True Then
             ipRow = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", "RemoteDesktop-UserMode-In-TCP", Nothing)
+            If ipRow = Nothing Then
+                MsgBox("Location of Registry Key NOT found!")
+                Exit Sub
+            End If
         Else
             If tbRegLocCustom.Text = "" Then
                 lblRegLocError.Visible = True
@@ -141,7 +145,9 @@ Public Class Form1
         ' lblholdY is the Y position for the next row added by btnAddNew.
         lblholdY.Text = CStr(ctrlLoc)
 
-        Dim lblSearch As Integer = InStrRev(ipRow, aaa) + Len(aaa)
+        ' The last entry is found with its "RA4=" prefix, so the same text in an RA6 entry after it
+        ' is not taken for it.
+        Dim lblSearch As Integer = InStrRev(ipRow, "RA4=" & aaa) + Len("RA4=" & aaa)
         lblHoldKeyRight.Text = Strings.Right(ipRow, Len(ipRow) - lblSearch)
 
         ' Enable the Save button
@@ -257,7 +263,7 @@ Public Class Form1
 
             End Try
         Next
-        lblCount.Text = CInt(lblCount.Text) - 1
+        lblCount.Text = CStr(original_Count - 1)
 
         ' Prevents writing a rule that has no RA4 entries left.
         If k = 0 Then
@@ -316,6 +322,10 @@ Public Class Form1
         Dim backupString As String
         ' Only the default rule is backed up. Custom rules have no backup.
         backupString = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", "RemoteDesktop-UserMode-In-TCP", Nothing)
+        If backupString Is Nothing Then
+            MsgBox("Location of Registry Key NOT found!")
+            Exit Sub
+        End If
         d.SetValue("BackupOriginalManual", backupString)
     End Sub
 
@@ -355,7 +365,7 @@ Public Class Form1
             d.SetValue("FirstTime", "1")
             d.SetValue("RegLocation", "0")
             d.SetValue("CustomPort", "")
-            d.SetValue("BackupOriginal", backupOriginal)
+            d.SetValue("BackupOriginal", If(backupOriginal, ""))
             d.SetValue("BackupCustom", "")
             d.SetValue("BackupDefault", "")
         Else

@@ -66,6 +66,10 @@ Public Class Form1Tests
         Return {"lblIP", "tbIP", "tbComment", "tbDate"}.Select(Function(part) Find(part & index).Text).ToArray()
     End Function
 
+    Private Sub DeleteDefaultRule()
+        Registry.LocalMachine.OpenSubKey(RulesKey.Replace("HKEY_LOCAL_MACHINE\", ""), True).DeleteValue(DefaultRule)
+    End Sub
+
     Private Function Setting(name As String, Optional subKey As String = "") As Object
         Return Registry.GetValue(SettingsKey & subKey, name, Nothing)
     End Function
@@ -83,6 +87,11 @@ Public Class Form1Tests
         Assert.Equal("0", Setting("FirstTime"))
         Assert.True(DirectCast(Find("rbRegLocCustom"), RadioButton).Checked)
         Assert.Equal(CustomRule, Find("tbRegLocCustom").Text)
+
+        Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\SekurAliro")
+        DeleteDefaultRule()
+        Start()
+        Assert.Equal({"1", ""}, {Setting("FirstTime"), Setting("BackupOriginal")})
     End Sub
 
     <Fact>
@@ -101,6 +110,9 @@ Public Class Form1Tests
         Assert.True(Find("btnSave").Enabled)
         Assert.True(Find("tbAddIP").Visible And Find("btnAddNew").Visible)
         Assert.Equal(TodayText, Find("tbDate").Text)
+
+        DeleteDefaultRule()
+        Assert.Equal("Location of Registry Key NOT found!", Click("btnLoadReg"))
     End Sub
 
     <Fact>
@@ -177,13 +189,24 @@ Public Class Form1Tests
         Find("tbIP1").Text = ""
         Assert.Equal("No IP addresses to change!", Click("btnSave"))
         Assert.Equal(saved, Registry.GetValue(RulesKey, CustomRule, Nothing))
+
+        ' A rule scoped to the local subnet names it in both RA4 and RA6.
+        Registry.SetValue(RulesKey, CustomRule, RuleHead & "RA4=LocalSubnet|RA6=LocalSubnet|" & RuleTail)
+        Click("btnLoadReg")
+        Click("btnSave")
+        Assert.Equal(RuleHead & "RA4=LocalSubnet|RA6=LocalSubnet|" & RuleTail, Registry.GetValue(RulesKey, CustomRule, Nothing))
     End Sub
 
     <Fact>
     Public Sub BackupStoresTheDefaultRule()
         Start()
         Click("btnBackup")
-        Assert.Equal(Registry.GetValue(RulesKey, DefaultRule, Nothing), Setting("BackupOriginalManual"))
+        Dim backup = Setting("BackupOriginalManual")
+        Assert.Equal(Registry.GetValue(RulesKey, DefaultRule, Nothing), backup)
+
+        DeleteDefaultRule()
+        Assert.Equal("Location of Registry Key NOT found!", Click("btnBackup"))
+        Assert.Equal(backup, Setting("BackupOriginalManual"))
     End Sub
 
     <Fact>
