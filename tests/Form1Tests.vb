@@ -253,6 +253,7 @@ Public Class Form1Tests
     <Fact>
     Public Sub IsValidIPTakesOnlyDottedIPv4Addresses()
         Dim addresses = {"0.0.0.0", "255.255.255.255", "10.01.1.001", "256.0.0.1", "1.2.3", "1.2.3.4.5", "198.51.100.0/24", "192.0.2.1-192.0.2.9", "::1", " 1.2.3.4", ""}
-        Assert.Equal({True, True, True, False, False, False, False, False, False, False, False}, addresses.Select(Function(a) New Form1().IsValidIP(a)))
+        form = New Form1
+        Assert.Equal({True, True, True, False, False, False, False, False, False, False, False}, addresses.Select(Function(a) form.IsValidIP(a)))
     End Sub
 End Class
