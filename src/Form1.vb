@@ -314,7 +314,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnBackup.Click
+    Private Sub btnBackup_Click(sender As Object, e As EventArgs) Handles btnBackup.Click
         Dim d As RegistryKey
         d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
 
