@@ -8,8 +8,8 @@ Public Class Form1
         ' The "/" in this format is the culture's date separator, so stored dates may use another
         ' character on other locales.
         Dim currentDate As DateTime = Now
-        Dim d As RegistryKey
-        d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
+        Dim settingsKey As RegistryKey
+        settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
         tbDate.Text = currentDate.ToString("yyyy/MM/dd")
 
         ' Read value for IP Address starting with RA4 in the Registry
@@ -42,7 +42,7 @@ Public Class Form1
             ' here so the open below does not return Nothing.
             ipRow = Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\SekurAliro\" & tbRegLocCustom.Text, tbRegLocCustom.Text, Nothing)
             If ipRow = Nothing Then
-                d.CreateSubKey(tbRegLocCustom.Text)
+                settingsKey.CreateSubKey(tbRegLocCustom.Text)
             End If
 
             ipRow = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", tbRegLocCustom.Text, Nothing)
@@ -89,9 +89,9 @@ Public Class Form1
         Dim ctrlLoc As Integer = 160
         Dim aaa As String = Nothing
         If rbRegLocDefault.Checked = True Then
-            d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
+            settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
         Else
-            d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro\" & tbRegLocCustom.Text, True)
+            settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro\" & tbRegLocCustom.Text, True)
         End If
         For Each sss In ss
             If Strings.Left(sss, 3) = "RA4" Then
@@ -123,14 +123,14 @@ Public Class Form1
                 tb2.Size = New Size(300, 20)
                 ' Comments and dates are keyed by row position, not by address, so they follow the
                 ' order of the RA4 entries.
-                tb2.Text = d.GetValue("ScopeComment" & CStr(count), Nothing)
+                tb2.Text = settingsKey.GetValue("ScopeComment" & CStr(count), Nothing)
                 Me.Controls.Add(tb2)
 
                 Dim tb3 As New TextBox
                 tb3.Name = "tbDate" & CStr(count)
                 tb3.Location = New Point(520, ctrlLoc)
                 tb3.Size = New Size(100, 20)
-                tb3.Text = d.GetValue("ScopeDate" & CStr(count), Nothing)
+                tb3.Text = settingsKey.GetValue("ScopeDate" & CStr(count), Nothing)
                 Me.Controls.Add(tb3)
                 count += 1
                 ' lblCount holds the index of the last row, not the row count. btnAddNew adds 1 to
@@ -204,20 +204,20 @@ Public Class Form1
         Dim count As Integer = 0
         Dim groupString As String = ""
         Dim strIP As String
-        Dim d As RegistryKey
-        d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
+        Dim settingsKey As RegistryKey
+        settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
         ' The port and location choice are stored before any early exit, so they persist even when
         ' nothing else is saved.
-        d.SetValue("CustomPort", tbRegLocCustom.Text)
+        settingsKey.SetValue("CustomPort", tbRegLocCustom.Text)
         lblRegLocError.Visible = False
 
         ' Set Registry flag to show whether the default location or custom is used
 
         If rbRegLocDefault.Checked = True Then
-            d.SetValue("RegLocation", "0")
+            settingsKey.SetValue("RegLocation", "0")
         Else    ' RegLocation Custom was selected
-            d.SetValue("RegLocation", "1")
-            d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro" & "\" & tbRegLocCustom.Text, True)
+            settingsKey.SetValue("RegLocation", "1")
+            settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro" & "\" & tbRegLocCustom.Text, True)
         End If
 
         ' Get the ending sub-key if more than one
@@ -233,8 +233,8 @@ Public Class Form1
         ' Loop through the subkeys and put new values in the registry
         For i = 0 To CInt(lblCount.Text)
             Try
-                d.DeleteValue("ScopeComment" & CStr(i))
-                d.DeleteValue("ScopeDate" & CStr(i))
+                settingsKey.DeleteValue("ScopeComment" & CStr(i))
+                settingsKey.DeleteValue("ScopeDate" & CStr(i))
             Catch
 
             Finally
@@ -253,8 +253,8 @@ Public Class Form1
                     ' load.
                     groupString = groupString & "RA4=" & strIP & "|"
                     lblCount.Text = CStr(k)
-                    d.SetValue("ScopeComment" & CStr(k), Me.Controls("tbComment" & CStr(i)).Text)
-                    d.SetValue("ScopeDate" & CStr(k), Me.Controls("tbDate" & CStr(i)).Text)
+                    settingsKey.SetValue("ScopeComment" & CStr(k), Me.Controls("tbComment" & CStr(i)).Text)
+                    settingsKey.SetValue("ScopeDate" & CStr(k), Me.Controls("tbDate" & CStr(i)).Text)
                     k += 1
                 End If
             Catch
@@ -272,14 +272,14 @@ Public Class Form1
         End If
         lblHoldScope.Text = groupString
         Dim tempString = lblHoldKeyLeft.Text & lblHoldScope.Text & lblHoldKeyRight.Text
-        Dim z As RegistryKey
+        Dim rulesKey As RegistryKey
         If rbRegLocDefault.Checked = True Then
             ' Opening this HKLM key for writing requires administrator rights.
-            z = Registry.LocalMachine.OpenSubKey("SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", True)
-            z.SetValue("RemoteDesktop-UserMode-In-TCP", tempString)
+            rulesKey = Registry.LocalMachine.OpenSubKey("SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", True)
+            rulesKey.SetValue("RemoteDesktop-UserMode-In-TCP", tempString)
         Else    ' RegLocation Custom was selected
-            z = Registry.LocalMachine.OpenSubKey("SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", True)
-            z.SetValue(tbRegLocCustom.Text, tempString)
+            rulesKey = Registry.LocalMachine.OpenSubKey("SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", True)
+            rulesKey.SetValue(tbRegLocCustom.Text, tempString)
         End If
         MsgBox("Saved!")
         lblCount.Text = "0"
@@ -315,8 +315,8 @@ Public Class Form1
     End Sub
 
     Private Sub btnBackup_Click(sender As Object, e As EventArgs) Handles btnBackup.Click
-        Dim d As RegistryKey
-        d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
+        Dim settingsKey As RegistryKey
+        settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
 
         lblRegLocError.Visible = False
         Dim backupString As String
@@ -326,12 +326,12 @@ Public Class Form1
             MsgBox("Location of Registry Key NOT found!")
             Exit Sub
         End If
-        d.SetValue("BackupOriginalManual", backupString)
+        settingsKey.SetValue("BackupOriginalManual", backupString)
     End Sub
 
     Private Sub btnRestore_Click(sender As Object, e As EventArgs) Handles btnRestore.Click
-        Dim d As RegistryKey
-        d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
+        Dim settingsKey As RegistryKey
+        settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
         Dim backupString As String
 
         backupString = Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\SekurAliro", "BackupOriginalManual", Nothing)
@@ -339,9 +339,9 @@ Public Class Form1
         ' A missing backup value compares equal to "", so it is reported the same as an empty one.
         If backupString <> "" Then
             If MsgBox("Are you sure you want to restore the previous registry key?", vbQuestion + vbYesNo, "Quit") = MsgBoxResult.Yes Then
-                Dim z As RegistryKey
-                z = Registry.LocalMachine.OpenSubKey("SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", True)
-                z.SetValue("RemoteDesktop-UserMode-In-TCP", backupString)
+                Dim rulesKey As RegistryKey
+                rulesKey = Registry.LocalMachine.OpenSubKey("SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", True)
+                rulesKey.SetValue("RemoteDesktop-UserMode-In-TCP", backupString)
             End If
         Else
             lblRegLocError.Text = "No Backup found!"
@@ -353,24 +353,24 @@ Public Class Form1
         ' Check to see if this application has already been run in the Registry
 
         Dim regFlagRegLocation, backupOriginal As String
-        Dim d As RegistryKey
-        d = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
+        Dim settingsKey As RegistryKey
+        settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
         ' The key is missing only on the first run. Later runs restore the last location choice
         ' instead.
-        If d Is Nothing Then
-            d = Registry.CurrentUser.CreateSubKey("SOFTWARE\SekurAliro")
+        If settingsKey Is Nothing Then
+            settingsKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\SekurAliro")
             backupOriginal = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", "RemoteDesktop-UserMode-In-TCP", Nothing)
 
-            d.SetValue("Version", "1.0")
-            d.SetValue("FirstTime", "1")
-            d.SetValue("RegLocation", "0")
-            d.SetValue("CustomPort", "")
-            d.SetValue("BackupOriginal", If(backupOriginal, ""))
-            d.SetValue("BackupCustom", "")
-            d.SetValue("BackupDefault", "")
+            settingsKey.SetValue("Version", "1.0")
+            settingsKey.SetValue("FirstTime", "1")
+            settingsKey.SetValue("RegLocation", "0")
+            settingsKey.SetValue("CustomPort", "")
+            settingsKey.SetValue("BackupOriginal", If(backupOriginal, ""))
+            settingsKey.SetValue("BackupCustom", "")
+            settingsKey.SetValue("BackupDefault", "")
         Else
-            d.SetValue("FirstTime", "0")
-            regFlagRegLocation = d.GetValue("RegLocation")
+            settingsKey.SetValue("FirstTime", "0")
+            regFlagRegLocation = settingsKey.GetValue("RegLocation")
 
             If regFlagRegLocation = "0" Then
                 rbRegLocDefault.Checked = True
@@ -378,7 +378,7 @@ Public Class Form1
                 ' Checking this raises rbRegLocCustom_CheckedChanged, which enables the text box
                 ' before its text is set.
                 rbRegLocCustom.Checked = True
-                tbRegLocCustom.Text = d.GetValue("CustomPort")
+                tbRegLocCustom.Text = settingsKey.GetValue("CustomPort")
             End If
 
         End If
