@@ -76,8 +76,8 @@ Public Class Form1
         lblHoldKeyLeft.Text = Strings.Left(ipRow, ipRow.IndexOf("|RA4=") + 1)
 
         ' Split the IP Address Values into several text fields on the form
-        Dim ss() As String = ipRow.Split("|"c)
-        Dim sss As String
+        Dim entries() As String = ipRow.Split("|"c)
+        Dim entry As String
 
         tbAddIP.Visible = True
         tbAddComment.Visible = True
@@ -87,51 +87,51 @@ Public Class Form1
 
         Dim count As Integer = 0
         Dim ctrlLoc As Integer = 160
-        Dim aaa As String = Nothing
+        Dim lastAddress As String = Nothing
         If rbRegLocDefault.Checked = True Then
             settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
         Else
             settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro\" & tbRegLocCustom.Text, True)
         End If
-        For Each sss In ss
-            If Strings.Left(sss, 3) = "RA4" Then
+        For Each entry In entries
+            If Strings.Left(entry, 3) = "RA4" Then
                 'Add the label with the item number in front of it
-                Dim lblManual2 As New Label
+                Dim lblRowNumber As New Label
                 ' Save and the clearing loops find rows by these names, so the suffixes must run
                 ' 0, 1, 2… without gaps.
-                lblManual2.Name = "lblIP" & count
-                lblManual2.Location = New Point(10, ctrlLoc + 3)
-                lblManual2.Size = New Size(20, 20)
-                lblManual2.Text = count + 1 & ":"
-                Me.Controls.Add(lblManual2)
+                lblRowNumber.Name = "lblIP" & count
+                lblRowNumber.Location = New Point(10, ctrlLoc + 3)
+                lblRowNumber.Size = New Size(20, 20)
+                lblRowNumber.Text = count + 1 & ":"
+                Me.Controls.Add(lblRowNumber)
 
-                Dim tb1 As New TextBox
-                tb1.Name = "tbIP" & CStr(count)
-                tb1.Location = New Point(30, ctrlLoc)
-                tb1.Size = New Size(150, 20)
+                Dim tbRowIP As New TextBox
+                tbRowIP.Name = "tbIP" & CStr(count)
+                tbRowIP.Location = New Point(30, ctrlLoc)
+                tbRowIP.Size = New Size(150, 20)
 
                 ' Drops the 4-character "RA4=" prefix.
-                tb1.Text = Strings.Right(sss, Len(sss) - 4)
+                tbRowIP.Text = Strings.Right(entry, Len(entry) - 4)
                 ' Entries that are not a plain dotted IPv4 address are shown read-only. Save still
                 ' writes their text back.
-                If IsValidIP(tb1.Text) = False Then tb1.Enabled = False
-                Me.Controls.Add(tb1)
-                aaa = tb1.Text
-                Dim tb2 As New TextBox
-                tb2.Name = "tbComment" & CStr(count)
-                tb2.Location = New Point(200, ctrlLoc)
-                tb2.Size = New Size(300, 20)
+                If IsValidIP(tbRowIP.Text) = False Then tbRowIP.Enabled = False
+                Me.Controls.Add(tbRowIP)
+                lastAddress = tbRowIP.Text
+                Dim tbRowComment As New TextBox
+                tbRowComment.Name = "tbComment" & CStr(count)
+                tbRowComment.Location = New Point(200, ctrlLoc)
+                tbRowComment.Size = New Size(300, 20)
                 ' Comments and dates are keyed by row position, not by address, so they follow the
                 ' order of the RA4 entries.
-                tb2.Text = settingsKey.GetValue("ScopeComment" & CStr(count), Nothing)
-                Me.Controls.Add(tb2)
+                tbRowComment.Text = settingsKey.GetValue("ScopeComment" & CStr(count), Nothing)
+                Me.Controls.Add(tbRowComment)
 
-                Dim tb3 As New TextBox
-                tb3.Name = "tbDate" & CStr(count)
-                tb3.Location = New Point(520, ctrlLoc)
-                tb3.Size = New Size(100, 20)
-                tb3.Text = settingsKey.GetValue("ScopeDate" & CStr(count), Nothing)
-                Me.Controls.Add(tb3)
+                Dim tbRowDate As New TextBox
+                tbRowDate.Name = "tbDate" & CStr(count)
+                tbRowDate.Location = New Point(520, ctrlLoc)
+                tbRowDate.Size = New Size(100, 20)
+                tbRowDate.Text = settingsKey.GetValue("ScopeDate" & CStr(count), Nothing)
+                Me.Controls.Add(tbRowDate)
                 count += 1
                 ' lblCount holds the index of the last row, not the row count. btnAddNew adds 1 to
                 ' it to name the next row.
@@ -147,8 +147,8 @@ Public Class Form1
 
         ' The last entry is found with its "RA4=" prefix, so the same text in an RA6 entry after it
         ' is not taken for it.
-        Dim lblSearch As Integer = InStrRev(ipRow, "RA4=" & aaa) + Len("RA4=" & aaa)
-        lblHoldKeyRight.Text = Strings.Right(ipRow, Len(ipRow) - lblSearch)
+        Dim lastEntryEnd As Integer = InStrRev(ipRow, "RA4=" & lastAddress) + Len("RA4=" & lastAddress)
+        lblHoldKeyRight.Text = Strings.Right(ipRow, Len(ipRow) - lastEntryEnd)
 
         ' Enable the Save button
         btnSave.Enabled = True
@@ -401,34 +401,34 @@ Public Class Form1
         Dim newY As Integer = CInt(lblholdY.Text)
 
         'Add the label with the item number in front of it
-        Dim lblManual2 As New Label
-        lblManual2.Name = "lblIP" & CStr(countNext)
-        lblManual2.Location = New Point(10, newY + 3)
-        lblManual2.Size = New Size(20, 20)
-        lblManual2.Text = countNext + 1 & ":"
-        Me.Controls.Add(lblManual2)
+        Dim lblRowNumber As New Label
+        lblRowNumber.Name = "lblIP" & CStr(countNext)
+        lblRowNumber.Location = New Point(10, newY + 3)
+        lblRowNumber.Size = New Size(20, 20)
+        lblRowNumber.Text = countNext + 1 & ":"
+        Me.Controls.Add(lblRowNumber)
 
-        Dim tb1 As New TextBox
-        tb1.Name = "tbIP" & CStr(countNext)
-        tb1.Location = New Point(30, newY)
-        tb1.Size = New Size(150, 20)
+        Dim tbRowIP As New TextBox
+        tbRowIP.Name = "tbIP" & CStr(countNext)
+        tbRowIP.Location = New Point(30, newY)
+        tbRowIP.Size = New Size(150, 20)
 
-        tb1.Text = tbAddIP.Text
-        Me.Controls.Add(tb1)
+        tbRowIP.Text = tbAddIP.Text
+        Me.Controls.Add(tbRowIP)
 
-        Dim tb2 As New TextBox
-        tb2.Name = "tbComment" & CStr(countNext)
-        tb2.Location = New Point(200, newY)
-        tb2.Size = New Size(300, 20)
-        tb2.Text = tbAddComment.Text
-        Me.Controls.Add(tb2)
+        Dim tbRowComment As New TextBox
+        tbRowComment.Name = "tbComment" & CStr(countNext)
+        tbRowComment.Location = New Point(200, newY)
+        tbRowComment.Size = New Size(300, 20)
+        tbRowComment.Text = tbAddComment.Text
+        Me.Controls.Add(tbRowComment)
 
-        Dim tb3 As New TextBox
-        tb3.Name = "tbDate" & CStr(countNext)
-        tb3.Location = New Point(520, newY)
-        tb3.Size = New Size(100, 20)
-        tb3.Text = currentDate.ToString("yyyy/MM/dd")
-        Me.Controls.Add(tb3)
+        Dim tbRowDate As New TextBox
+        tbRowDate.Name = "tbDate" & CStr(countNext)
+        tbRowDate.Location = New Point(520, newY)
+        tbRowDate.Size = New Size(100, 20)
+        tbRowDate.Text = currentDate.ToString("yyyy/MM/dd")
+        Me.Controls.Add(tbRowDate)
         lblCount.Text = CInt(lblCount.Text) + 1
         lblholdY.Text = CInt(lblholdY.Text) + 25
         'Reset the Add Scope fields to blank
