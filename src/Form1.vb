@@ -201,7 +201,6 @@ Public Class Form1
         End If
         Dim k As Integer
         Dim i As Integer
-        Dim count As Integer = 0
         Dim groupString As String = ""
         Dim strIP As String
         Dim settingsKey As RegistryKey
@@ -271,20 +270,19 @@ Public Class Form1
             Exit Sub
         End If
         lblHoldScope.Text = groupString
-        Dim tempString = lblHoldKeyLeft.Text & lblHoldScope.Text & lblHoldKeyRight.Text
+        Dim newRule = lblHoldKeyLeft.Text & lblHoldScope.Text & lblHoldKeyRight.Text
         Dim rulesKey As RegistryKey
         If rbRegLocDefault.Checked = True Then
             ' Opening this HKLM key for writing requires administrator rights.
             rulesKey = Registry.LocalMachine.OpenSubKey("SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", True)
-            rulesKey.SetValue("RemoteDesktop-UserMode-In-TCP", tempString)
+            rulesKey.SetValue("RemoteDesktop-UserMode-In-TCP", newRule)
         Else    ' RegLocation Custom was selected
             rulesKey = Registry.LocalMachine.OpenSubKey("SYSTEM\ControlSet001\Services\SharedAccess\Parameters\FirewallPolicy\FirewallRules", True)
-            rulesKey.SetValue(tbRegLocCustom.Text, tempString)
+            rulesKey.SetValue(tbRegLocCustom.Text, newRule)
         End If
         MsgBox("Saved!")
         lblCount.Text = "0"
 
-        count = 0
         tbAddIP.Visible = False
         tbAddComment.Visible = False
         tbDate.Visible = False
@@ -330,8 +328,6 @@ Public Class Form1
     End Sub
 
     Private Sub btnRestore_Click(sender As Object, e As EventArgs) Handles btnRestore.Click
-        Dim settingsKey As RegistryKey
-        settingsKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\SekurAliro", True)
         Dim backupString As String
 
         backupString = Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\SekurAliro", "BackupOriginalManual", Nothing)
